@@ -295,7 +295,7 @@ Public Class Form1
 
             ' Recurses into every subfolder. GetFiles above applies the filter to this folder
             ' only.
-            For Each dir In System.IO.Directory.GetDirectories(folderPath)
+            For Each dir As String In System.IO.Directory.GetDirectories(folderPath)
                 Application.DoEvents()
                 If isCancelled Then Exit For
                 LoadFilesFromFolder(dir)

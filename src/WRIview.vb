@@ -5,6 +5,8 @@ Imports System.Text
 
 Module WRIview
     Private GetWRI As WRIheader
+    'Write.ini font substitutes, filled by Form1_Load: row 0 the font name, row 1 its substitute
+    Public fontList(,) As String
     Private Structure WRIheader
         Friend wIdent As Short                'ID = &HBE31 or &HBE32
         Friend dty As Short                   '0 for document
