@@ -134,12 +134,13 @@ Public Class Form1
         End If
     End Sub
 
-    ' Another button click event
+    ' Technical button click event - shows the technical dump of the selected file
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim j As Integer = lstFiles.SelectedIndex + 1
-        If j < 0 OrElse j >= folderNames.Length Then
+        If j < 1 OrElse j >= folderNames.Length Then
             Return
         End If
+        RichTextBox1.Text = getWRIHeader(folderNames(j))
     End Sub
 
     ' Mouse double click event for the file list
