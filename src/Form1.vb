@@ -57,7 +57,6 @@ Public Class Form1
             e.Cancel = True ' Prevent form from closing
         Else
             SaveSettings()
-            Application.Exit()
         End If
     End Sub
 
