@@ -3,6 +3,11 @@ Imports Settings = WRIView.My.MySettings
 ' The window's jobs, each through Form1's own handlers as a user reaches them.
 Public Class WindowTests
 
+    ' Each test starts with the settings of a first run.
+    Public Sub New()
+        Settings.Default.Reset()
+    End Sub
+
     <Fact>
     Public Sub TheProgramStartsWithForm1ShowingTheSavedFilterAndTheFontSubstitutes()
         OnUiThread(Sub()
@@ -134,7 +139,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub ExitKeepsTheFolderAndFilterForTheNextStart()
+    Public Sub ExitAndClosingKeepTheFolderAndFilterForTheNextStart()
         Dim folder As String = FolderOf("onerun.wri")
         OnUiThread(Sub()
                        Settings.Default.dirName = folder
@@ -155,6 +160,11 @@ Public Class WindowTests
                        Answer("Cancel")
                        form.btnFromfolder.PerformClick()
                        Assert.Equal(folder, form.FolderBrowserDialog1.SelectedPath)
+                       form.TextBox2.Text = "*.txt"
+                       form.Close()
                    End Sub)
+        Settings.Default.filter = ""
+        Settings.Default.Reload()
+        Assert.Equal("*.txt", Settings.Default.filter)
     End Sub
 End Class
