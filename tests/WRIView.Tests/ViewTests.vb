@@ -28,6 +28,22 @@ Public Class ViewTests
     End Sub
 
     <Fact>
+    Public Sub UnderlineLeavesOutTheWhiteSpaceThatStartsTheRun()
+        OnUiThread(Sub()
+                       Dim form = ShowForm()
+                       AddFile(form, Path.Combine(Fixtures, "underline.wri"))
+                       form.lstFiles.SelectedIndex = 0
+                       Dim view = form.RichTextBox1
+                       Assert.StartsWith("  Underlined words", view.Text)
+                       view.Select(1, 1)
+                       Assert.False(view.SelectionFont.Underline)
+                       view.Select(2, 1)
+                       Assert.True(view.SelectionFont.Underline)
+                       Assert.Equal(10.0F, view.SelectionFont.Size)
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub FilesThatAreNotWriteDocumentsGetOnlyTheStatusLine()
         OnUiThread(Sub()
                        Dim form = ShowForm()
