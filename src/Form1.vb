@@ -299,6 +299,7 @@ Public Class Form1
                 Application.DoEvents()
                 If isCancelled Then Exit For
                 LoadFilesFromFolder(dir)
+                isBusy = True ' The call above leaves it False when it ends.
             Next dir
         Catch ex As Exception
             ' Handle exception silently

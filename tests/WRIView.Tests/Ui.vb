@@ -72,13 +72,17 @@ Friend Module Ui
         Return seen
     End Function
 
-    ' Runs action once while the window loads a folder, at the load's first DoEvents.
+    ' Runs action once while the window loads a folder, at the load's first DoEvents after a file
+    ' has been listed. Every other tick outlasts the timer's interval, so the timer is due again at
+    ' the next DoEvents.
     Public Sub WhileLoading(form As Global.WRIView.Form1, action As Action)
         Dim timer As New Timer With {.Interval = 1}
         AddHandler timer.Tick, Sub()
-                                   If form.Label3.Text = "Loading!" Then
+                                   If form.Label3.Text = "Loading!" AndAlso form.lstFiles.Items.Count > 0 Then
                                        timer.Stop()
                                        action()
+                                   Else
+                                       Threading.Thread.Sleep(20)
                                    End If
                                End Sub
         timer.Start()

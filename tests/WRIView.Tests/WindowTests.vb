@@ -73,9 +73,10 @@ Public Class WindowTests
                    End Sub)
     End Sub
 
+    ' The key comes once the first subfolder has been read, whichever of the two that is.
     <Fact>
     Public Sub EscapeStopsAFolderLoad()
-        Dim folder As String = FolderOf("onerun.wri", "picture.wri", "notwrite.wri", "sub/onerun.wri")
+        Dim folder As String = FolderOf("a/onerun.wri", "b/picture.wri")
         OnUiThread(Sub()
                        Settings.Default.dirName = folder
                        Dim form = ShowForm()
@@ -87,9 +88,10 @@ Public Class WindowTests
                    End Sub)
     End Sub
 
+    ' The close comes once the first subfolder has been read, whichever of the two that is.
     <Fact>
     Public Sub ClosingDuringAFolderLoadIsRefusedAndStopsTheLoad()
-        Dim folder As String = FolderOf("onerun.wri", "picture.wri", "notwrite.wri", "sub/onerun.wri")
+        Dim folder As String = FolderOf("a/onerun.wri", "b/picture.wri")
         OnUiThread(Sub()
                        Settings.Default.dirName = folder
                        Dim form = ShowForm()
@@ -99,6 +101,8 @@ Public Class WindowTests
                        Assert.False(form.IsDisposed)
                        Assert.True(form.Visible)
                        Assert.Equal(1, form.lstFiles.Items.Count)
+                       form.Close()
+                       Assert.True(form.IsDisposed)
                    End Sub)
     End Sub
 
