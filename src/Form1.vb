@@ -31,13 +31,13 @@ Public Class Form1
             index += 1
             Dim Line As String = objReader.ReadLine()
 
-            ' Skip comments in the INI file
-            If Strings.Left(Line, 1) <> ";" Then
-                ' Every non-comment line needs an "=". n is its 1-based position, so "size=12"
-                ' gives n=5, key "size" and value "12".
+            ' Skip comments in the INI file, and lines without an "=" such as blank lines
+            If Strings.Left(Line, 1) <> ";" AndAlso InStr(1, Line, "=") > 0 Then
+                ' n is the 1-based position of the "=", so "size=12" gives n=5, key "size" and
+                ' value "12".
                 Dim n As Integer = InStr(1, Line, "=")
                 ' Preserve can resize only the last dimension, so each entry is a column: row 0
-                ' holds the key and row 1 the value. index also counts comment lines, so their
+                ' holds the key and row 1 the value. index also counts skipped lines, so their
                 ' columns stay Nothing.
                 ReDim Preserve fontList(1, index)
                 fontList(0, index) = Strings.Left(Line, n - 1)
@@ -66,6 +66,7 @@ Public Class Form1
             OpenFileDialog1.Filter = "WRI files|*.wri|All files|*.*"
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
                 isBusy = True
+                isCancelled = False ' A folder load that was stopped leaves it set.
                 addFiles(OpenFileDialog1.FileNames)
                 isBusy = False
             End If
@@ -147,7 +148,11 @@ Public Class Form1
         If lstFiles.Items.Count <> 0 AndAlso e.Button = MouseButtons.Left Then
             ' Uses the +1 offset because slot 0 of folderNames is unused.
             Dim hi As String = folderNames(lstFiles.SelectedIndex + 1)
-            Process.Start(hi)
+            Try
+                Process.Start(hi)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, "Could not open file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
@@ -178,7 +183,13 @@ Public Class Form1
 
         ' Blocks re-entry while DoEvents in StartProcessing lets the selection change.
         isBusy = True
-        StartProcessing()
+        Try
+            StartProcessing()
+        Catch ex As Exception
+            ' The file could not be read, for example because another program holds it.
+            HandleImageLoadError(folderNames(lstFiles.SelectedIndex + 1), ex)
+            Me.Cursor = Cursors.Default
+        End Try
         isBusy = False
     End Sub
 
@@ -220,6 +231,7 @@ Public Class Form1
             Try
                 viewWRI(filePath, 0, 0)
             Catch ex As Exception
+                LockWindowUpdate(0) ' viewWRI stopped before it released the window.
                 HandleImageLoadError(filePath, ex)
             End Try
         End If
@@ -240,8 +252,12 @@ Public Class Form1
         ' Append the error to the log file
         Dim errorMsg = $"{DateTime.Now}: {filePath} - {ex.Message}{Environment.NewLine}"
         ' A relative path, so the log goes to the current working directory, not
-        ' Application.StartupPath where Write.ini is read.
-        IO.File.AppendAllText("error_log.txt", errorMsg)
+        ' Application.StartupPath where Write.ini is read. A folder that can't be written to keeps
+        ' no log, and the message is still shown.
+        Try
+            IO.File.AppendAllText("error_log.txt", errorMsg)
+        Catch
+        End Try
     End Sub
 
     ' Adding files to the list

@@ -7,6 +7,9 @@ Module WRIview
     Private GetWRI As WRIheader
     'Write.ini font substitutes, filled by Form1_Load: row 0 the font name, row 1 its substitute
     Public fontList(,) As String
+    'The ANSI code page that Asc and Chr use, one byte a character, so that the pictures' bytes
+    'come through the strings unchanged
+    Private ReadOnly WriEncoding As Encoding = Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage)
     Private Structure WRIheader
         Friend wIdent As Short                'ID = &HBE31 or &HBE32
         Friend dty As Short                   '0 for document
@@ -134,7 +137,7 @@ Module WRIview
         j = fsWri.ReadInt16()
         L5 = j * 128 'font table
         Buffer = fsWri.ReadBytes(66)
-        TempHeader = System.Text.Encoding.Default.GetString(Buffer)
+        TempHeader = WriEncoding.GetString(Buffer)
         j = fsWri.ReadInt16()
         L6 = j * 128 'document size in pages
         If o = L1 Then o = -1
@@ -161,7 +164,7 @@ Module WRIview
             Fonts(j).Family = fsWri.ReadByte()
             If Fonts(j).Length <> -1 Then
                 Buffer = fsWri.ReadBytes(Fonts(j).Length - 1)
-                Temp = System.Text.Encoding.Default.GetString(Buffer)
+                Temp = WriEncoding.GetString(Buffer)
                 ' R E A D  F O N T N A M E
                 FontString(j) = Left(Temp, Len(Temp) - 1)
                 FontString2(j) = FontString(j)
@@ -232,7 +235,7 @@ Module WRIview
             fsWri.BaseStream.Position = i - 1
             B1 = fsWri.ReadByte()
             Buffer = fsWri.ReadBytes(B1)
-            Temp = System.Text.Encoding.Default.GetString(Buffer)
+            Temp = WriEncoding.GetString(Buffer)
             For ReadPos = 1 To B1
                 CurByte = Asc(Mid(Temp, ReadPos))
                 Temp1 = Convert.ToString(CurByte, 2).PadLeft(8, "0"c)
@@ -261,7 +264,7 @@ Module WRIview
                     ReadPos = C2 - TempC
                     fsWri2.BaseStream.Position = TempC + 1 - 1
                     Buffer = fsWri2.ReadBytes(ReadPos)
-                    Temp = System.Text.Encoding.Default.GetString(Buffer)
+                    Temp = WriEncoding.GetString(Buffer)
                     F1 = 0
                     If Left(Temp, 1) = Chr(136) Then
                         B3 = InStr(1, Temp, Chr(1) & Chr(0) & Chr(9) & Chr(0))
@@ -276,7 +279,7 @@ Module WRIview
                                 IO.Directory.CreateDirectory(Application.StartupPath & "\write")
                                 ImageExportTask = 1
                                 Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".wmf", IO.FileMode.Create))
-                                Buffer = System.Text.Encoding.Default.GetBytes(ReadString)
+                                Buffer = WriEncoding.GetBytes(ReadString)
                                 FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
                                 FileStart2.Close()
                                 Dim img1 = Image.FromFile(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".wmf")
@@ -306,7 +309,7 @@ Module WRIview
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
                             ImageExportTask = 1
                             Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".bmp", IO.FileMode.Create))
-                            Buffer = System.Text.Encoding.Default.GetBytes(ReadString)
+                            Buffer = WriEncoding.GetBytes(ReadString)
                             FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
                             FileStart2.Close()
                         ElseIf InStr(1, LCase(Temp), Chr(0) & "dib" & Chr(0)) > 0 Then
@@ -321,7 +324,8 @@ Module WRIview
                             ElseIf TempI = 1 Then
                                 ReadString = "BM" + StrDup(8, Chr(0)) + ">" + StrDup(3, Chr(0)) & ReadString
                             Else
-                                Stop
+                                'no colour table: the bits follow the 54 bytes of the headers
+                                ReadString = "BM" + StrDup(8, Chr(0)) + "6" + StrDup(3, Chr(0)) & ReadString
                             End If
 
                             ImageCounter = ImageCounter + 1
@@ -330,7 +334,7 @@ Module WRIview
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
                             ImageExportTask = 1
                             Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".bmp", IO.FileMode.Create))
-                            Buffer = System.Text.Encoding.Default.GetBytes(ReadString)
+                            Buffer = WriEncoding.GetBytes(ReadString)
                             FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
                             FileStart2.Close()
                         End If
@@ -348,7 +352,7 @@ Module WRIview
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
                             ImageExportTask = 1
                             Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".wmf", IO.FileMode.Create))
-                            Buffer = System.Text.Encoding.Default.GetBytes(ReadString)
+                            Buffer = WriEncoding.GetBytes(ReadString)
                             FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
                             FileStart2.Close()
                             Dim img1 = Image.FromFile(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".wmf")
@@ -415,8 +419,11 @@ Module WRIview
                     If F1 = 1 Then
                         LineCount(LinesCount) = 1
                         TxtLines(LinesCount) = Space(Len(Temp) - 1) & Chr(10)
-                        ReDim Preserve ObPosition(ImageCounter)
-                        ObPosition(ImageCounter) = TextOffset
+                        'only an object that got a picture number above has a position
+                        If ObPosition Is Nothing OrElse UBound(ObPosition) < ImageCounter Then
+                            ReDim Preserve ObPosition(ImageCounter)
+                            ObPosition(ImageCounter) = TextOffset
+                        End If
                     Else
                         TempL = Asc(Left(Temp, 1))
                         If TempL = 227 Or TempL = 136 Then
@@ -432,7 +439,7 @@ Module WRIview
                         fsWri2.BaseStream.Position = i + C3 + 4 - 1
                         B1 = fsWri2.ReadByte()
                         Buffer = fsWri2.ReadBytes(B1)
-                        Temp = System.Text.Encoding.Default.GetString(Buffer)
+                        Temp = WriEncoding.GetString(Buffer)
                         TempI = 0
                         If Asc(Left(Temp, 1)) = &H3D Then
                             If Len(Temp) > 2 Then
@@ -447,6 +454,7 @@ Module WRIview
                             FirstIndent = 0
                             LineSpacing = 0
                             CellPos = -1
+                            TabEntry = Nothing
                             For ReadPos = 1 To B1
                                 CurByte = Asc(Mid(Temp, ReadPos))
                                 If ReadPos = 2 Then
@@ -781,7 +789,7 @@ Module WRIview
                         fsWri2.BaseStream.Position = i + C3 + 4 - 1
                         B1 = fsWri2.ReadByte()
                         Buffer = fsWri2.ReadBytes(B1)
-                        Temp = System.Text.Encoding.Default.GetString(Buffer)
+                        Temp = WriEncoding.GetString(Buffer)
                         Bold = 0
                         Italic = 0
                         Underline = 0
@@ -1011,7 +1019,7 @@ Module WRIview
         j = fsWri.ReadInt16()
         L5 = j * 128                          'font table
         Buffer = fsWri.ReadBytes(66)
-        TempHeader = System.Text.Encoding.Default.GetString(Buffer)
+        TempHeader = WriEncoding.GetString(Buffer)
         j = fsWri.ReadInt16()
         L6 = j * 128                          'document size in pages
         If o = L1 Then o = -1
@@ -1072,7 +1080,7 @@ Module WRIview
             Fonts(j).Family = fsWri.ReadByte()
             If Fonts(j).Length <> -1 Then
                 Buffer = fsWri.ReadBytes(Fonts(j).Length - 1)
-                Temp = System.Text.Encoding.Default.GetString(Buffer)
+                Temp = WriEncoding.GetString(Buffer)
                 ' R E A D  F O N T N A M E
                 FontString(j) = Left(Temp, Len(Temp) - 1)
                 FontString2(j) = FontString(j)
@@ -1166,7 +1174,7 @@ Module WRIview
             B1 = fsWri.ReadByte()
             nethead = nethead & vbCrLf & "Bytes              : " + B1.ToString() + vbCrLf
             Buffer = fsWri.ReadBytes(B1)
-            Temp = System.Text.Encoding.Default.GetString(Buffer)
+            Temp = WriEncoding.GetString(Buffer)
             For ReadPos = 1 To B1
                 CurByte = Asc(Mid(Temp, ReadPos))
                 Temp1 = Convert.ToString(CurByte, 2).PadLeft(8, "0"c)
@@ -1287,7 +1295,7 @@ Module WRIview
                     nethead = nethead & "   Offset   : " + C3.ToString() + vbCrLf
                     fsWri2.BaseStream.Position = TempC + 1 - 1
                     Buffer = fsWri2.ReadBytes(ReadPos)
-                    Temp = System.Text.Encoding.Default.GetString(Buffer)
+                    Temp = WriEncoding.GetString(Buffer)
 
                     ' OLE ATTRIBUTE & IMAGE PART
                     ' ============================================ 
@@ -1436,7 +1444,6 @@ Module WRIview
                             TxtLines(LinesCount) = Space(Len(Temp))
                             EndString2 = ""
                         ElseIf B3 > 127 And B3 < 255 And B3 <> 169 And B3 <> 157 And B3 <> 172 And B3 <> 149 Then
-                            Stop
                         End If
                         nethead = nethead & "             *Text" & vbCrLf
                     End If
@@ -1450,7 +1457,7 @@ Module WRIview
                         B1 = fsWri2.ReadByte()
                         nethead = nethead & "               Size          : " + B1.ToString() + vbCrLf
                         Buffer = fsWri2.ReadBytes(B1)
-                        Temp = System.Text.Encoding.Default.GetString(Buffer)
+                        Temp = WriEncoding.GetString(Buffer)
                         TempI = 0
                         If Asc(Left(Temp, 1)) = &H3D Then
                             If Len(Temp) > 2 Then
@@ -1668,7 +1675,7 @@ Module WRIview
                         B1 = fsWri2.ReadByte()
                         nethead = nethead & "               Size          : " + B1.ToString() + vbCrLf
                         Buffer = fsWri2.ReadBytes(B1)
-                        Temp = System.Text.Encoding.Default.GetString(Buffer)
+                        Temp = WriEncoding.GetString(Buffer)
                         Bold = 0
                         Italic = 0
                         Underline = 0
@@ -1819,15 +1826,14 @@ Module WRIview
         Return (isInstalled)
     End Function
     Private Function ConvertTwipsToPixel(ByVal lngTwips As Long, ByVal blnHorizontal As Boolean) As Long
-        Dim GR As System.Drawing.Graphics
-
         'Buffer Graphics Output Window Form1
-        GR = Form1.CreateGraphics()
-        If blnHorizontal = True Then
-            Return (lngTwips / 1440) * GR.DpiX
-        Else
-            Return (lngTwips / 1440) * GR.DpiY
-        End If
+        Using GR As System.Drawing.Graphics = Form1.CreateGraphics()
+            If blnHorizontal = True Then
+                Return (lngTwips / 1440) * GR.DpiX
+            Else
+                Return (lngTwips / 1440) * GR.DpiY
+            End If
+        End Using
     End Function
 
     'Sets the line spacing of the selected text in a RichTextBox
@@ -1838,7 +1844,7 @@ Module WRIview
     Private Function SendMessage(ByVal hWnd As System.Runtime.InteropServices.HandleRef,
              ByVal msg As Integer, ByVal wParam As Integer, ByRef lParam As Paraformat2) As Integer
     End Function
-    Private Declare Function LockWindowUpdate Lib "user32" (ByVal hWnd As Integer) As Integer
+    Friend Declare Function LockWindowUpdate Lib "user32" (ByVal hWnd As Integer) As Integer
 
     Private Const EM_LINEFROMCHAR = &HC9
     Private Const EM_LINEINDEX = &HBB

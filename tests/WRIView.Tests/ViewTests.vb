@@ -61,11 +61,14 @@ Public Class ViewTests
                    End Sub)
     End Sub
 
+    ' A log that can't be written (here a folder stands in its place) is left out.
     <Fact>
     Public Sub ViewingTellsOfAnEmptyListAGoneFileAndAFileTheReaderCannotRead()
-        Dim folder As String = FolderOf("onerun.wri", "truncated.wri")
+        Dim folder As String = FolderOf("onerun.wri", "underline.wri", "truncated.wri")
         Dim gone As String = Path.Combine(folder, "onerun.wri")
+        Dim locked As String = Path.Combine(folder, "underline.wri")
         Dim truncated As String = Path.Combine(folder, "truncated.wri")
+        If Directory.Exists("error_log.txt") Then Directory.Delete("error_log.txt")
         File.Delete("error_log.txt")
         OnUiThread(Sub()
                        Dim form = ShowForm()
@@ -74,14 +77,43 @@ Public Class ViewTests
                        Assert.Equal({"Please add files."}, asked)
 
                        AddFile(form, gone)
+                       AddFile(form, locked)
                        AddFile(form, truncated)
                        File.Delete(gone)
-                       asked = Answer("OK", "OK")
+                       asked = Answer("OK", "OK", "OK")
                        form.lstFiles.SelectedIndex = 0
-                       form.lstFiles.SelectedIndex = 1
-                       Assert.Equal({"File Not Found: " & gone, "Error loading: Unable to read beyond the end of the stream."}, asked)
+                       Directory.CreateDirectory("error_log.txt")
+                       Using File.Open(locked, FileMode.Open, FileAccess.Read, FileShare.None)
+                           form.lstFiles.SelectedIndex = 1
+                       End Using
+                       Directory.Delete("error_log.txt")
+                       Assert.Equal(Cursors.Default, form.Cursor)
+                       form.lstFiles.SelectedIndex = 2
+                       Assert.Equal({"File Not Found: " & gone, "Error loading: Sharing violation on path " & locked, "Error loading: Unable to read beyond the end of the stream."}, asked)
                    End Sub)
         Assert.Contains(truncated & " - Unable to read beyond the end of the stream.", File.ReadAllText("error_log.txt"))
+    End Sub
+
+    ' Under Mono the view can't read back the pictures it writes (GDI+ is handed their backslash
+    ' path) and says so; the pictures stay in the folder "write".
+    <Fact>
+    Public Sub ViewingWritesOutTheDocumentsPicturesWhole()
+        OnUiThread(Sub()
+                       Dim form = ShowForm()
+                       AddFile(form, Path.Combine(Fixtures, "picture.wri"))
+                       AddFile(form, Path.Combine(Fixtures, "dib.wri"))
+                       Answer("OK", "OK")
+                       form.lstFiles.SelectedIndex = 0
+                       form.lstFiles.SelectedIndex = 1
+                   End Sub)
+        Dim written As String = Path.Combine(Application.StartupPath, "write")
+        ' A Paintbrush picture holds a whole bitmap file: it comes out byte for byte.
+        Dim bitmapFile = File.ReadAllBytes(Path.Combine(Fixtures, "picture.wri")).Skip(&HDB).Take(58)
+        Assert.Equal(bitmapFile, File.ReadAllBytes(Path.Combine(written, "picture.wri.1.bmp")).Take(58))
+        ' A DIB of 24 bits a pixel gets the file header that it lacks.
+        Using picture As New Bitmap(Path.Combine(written, "dib.wri.1.bmp"))
+            Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(0, 0).ToArgb())
+        End Using
     End Sub
 
     <Fact>
@@ -96,6 +128,7 @@ Public Class ViewTests
                        Assert.Contains("Fonts                : 2", dump)
                        Assert.Contains("Helv/Arial", dump)
                        Assert.Contains("Paragraph Table", dump)
+                       Assert.Contains("Page Width         : 12240 - 612", dump)
                        Assert.Equal("Write for Windows Document without OLE objects", form.ToolStripStatusLabel1.Text)
                    End Sub)
     End Sub

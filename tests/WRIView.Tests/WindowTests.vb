@@ -13,6 +13,8 @@ Public Class WindowTests
         OnUiThread(Sub()
                        Settings.Default.filter = "*.wri"
                        ShipWriteIni()
+                       ' A blank line, and a line after it.
+                       File.AppendAllText(Path.Combine(Application.StartupPath, "Write.ini"), vbCrLf & "System=Arial" & vbCrLf)
                        Dim isDefaultInstance As Boolean, filter As String = Nothing
                        Dim timer As New Timer With {.Interval = 200}
                        AddHandler timer.Tick, Sub()
@@ -29,7 +31,7 @@ Public Class WindowTests
                    End Sub)
         Dim fontList = Global.WRIView.WRIview.fontList
         Dim pairs = Enumerable.Range(0, fontList.GetLength(1)).Where(Function(i) fontList(0, i) IsNot Nothing).Select(Function(i) fontList(0, i) & "=" & fontList(1, i))
-        Assert.Equal(File.ReadAllLines(ShippedWriteIni).Where(Function(line) Not line.StartsWith(";")), pairs)
+        Assert.Equal(File.ReadAllLines(ShippedWriteIni).Where(Function(line) Not line.StartsWith(";")).Concat({"System=Arial"}), pairs)
         Assert.Contains("Helv=Arial", pairs)
     End Sub
 
@@ -139,6 +141,20 @@ Public Class WindowTests
                        Dim second = form.lstFiles.GetItemRectangle(1)
                        Raise(form.lstFiles, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, second.X + 2, second.Y + 2, 0))
                        Assert.Equal(other, form.ToolTip1.GetToolTip(form.lstFiles))
+                   End Sub)
+    End Sub
+
+    ' Under Mono no document can be handed to the desktop's program.
+    <Fact>
+    Public Sub DoubleClickingAFileThatCannotBeOpenedSaysWhy()
+        OnUiThread(Sub()
+                       Dim form = ShowForm()
+                       AddFile(form, Path.Combine(Fixtures, "onerun.wri"))
+                       form.lstFiles.SelectedIndex = 0
+                       Dim asked = Answer("OK")
+                       Raise(form.lstFiles, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                       Assert.Equal(1, asked.Count)
+                       Assert.False(form.IsDisposed)
                    End Sub)
     End Sub
 
