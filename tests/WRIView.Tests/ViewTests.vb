@@ -61,7 +61,7 @@ Public Class ViewTests
                    End Sub)
     End Sub
 
-    ' A log that can't be written (here a folder stands in its place) is left out.
+    ' While the log can't be written (here a folder stands in its place), the errors are still shown.
     <Fact>
     Public Sub ViewingTellsOfAnEmptyListAGoneFileAndAFileTheReaderCannotRead()
         Dim folder As String = FolderOf("onerun.wri", "underline.wri", "truncated.wri")
