@@ -31,11 +31,12 @@ Public Class Form1
             index += 1
             Dim Line As String = objReader.ReadLine()
 
+            ' n is the 1-based position of the "=", so "size=12" gives n=5, key "size" and
+            ' value "12".
+            Dim n As Integer = InStr(1, Line, "=")
+
             ' Skip comments in the INI file, and lines without an "=" such as blank lines
-            If Strings.Left(Line, 1) <> ";" AndAlso InStr(1, Line, "=") > 0 Then
-                ' n is the 1-based position of the "=", so "size=12" gives n=5, key "size" and
-                ' value "12".
-                Dim n As Integer = InStr(1, Line, "=")
+            If Strings.Left(Line, 1) <> ";" AndAlso n > 0 Then
                 ' Preserve can resize only the last dimension, so each entry is a column: row 0
                 ' holds the key and row 1 the value. index also counts skipped lines, so their
                 ' columns stay Nothing.
