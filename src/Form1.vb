@@ -7,8 +7,8 @@ Public Class Form1
     ' File and folder management
     Private dirName2 As String
     Private filter2 As String
-    Private folderNames As String() = Array.Empty(Of String)()
-    Private folderNames2 As String() = Array.Empty(Of String)()
+    Private filePaths As String() = Array.Empty(Of String)()
+    Private fileFolders As String() = Array.Empty(Of String)()
 
     ' Form Load event handler
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -81,8 +81,8 @@ Public Class Form1
             If response = DialogResult.Yes Then
                 lstFiles.Items.Clear()
                 ' Length 0. The next addFiles call grows both arrays back to count+1.
-                ReDim folderNames(-1)
-                ReDim folderNames2(-1)
+                ReDim filePaths(-1)
+                ReDim fileFolders(-1)
                 ToolStripStatusLabel1.Text = ""
                 RichTextBox1.Clear()
                 Label3.Text = "Add files!"
@@ -113,12 +113,12 @@ Public Class Form1
     End Sub
 
     ' Configuring control accessibility during file loading
-    Private Sub ConfigControls(ByVal bool As Boolean)
-        ToolStrip1.Enabled = bool
-        Button2.Enabled = bool
-        lstFiles.Enabled = bool
-        RichTextBox1.Enabled = bool
-        TextBox2.Enabled = bool
+    Private Sub ConfigControls(ByVal isEnabled As Boolean)
+        ToolStrip1.Enabled = isEnabled
+        Button2.Enabled = isEnabled
+        lstFiles.Enabled = isEnabled
+        RichTextBox1.Enabled = isEnabled
+        TextBox2.Enabled = isEnabled
     End Sub
 
     ' Help button click event
@@ -138,19 +138,19 @@ Public Class Form1
     ' Technical button click event - shows the technical dump of the selected file
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim j As Integer = lstFiles.SelectedIndex + 1
-        If j < 1 OrElse j >= folderNames.Length Then
+        If j < 1 OrElse j >= filePaths.Length Then
             Return
         End If
-        RichTextBox1.Text = getWRIHeader(folderNames(j))
+        RichTextBox1.Text = getWRIHeader(filePaths(j))
     End Sub
 
     ' Mouse double click event for the file list
     Private Sub lstFiles_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles lstFiles.MouseDoubleClick
         If lstFiles.Items.Count <> 0 AndAlso e.Button = MouseButtons.Left Then
-            ' Uses the +1 offset because slot 0 of folderNames is unused.
-            Dim hi As String = folderNames(lstFiles.SelectedIndex + 1)
+            ' Uses the +1 offset because slot 0 of filePaths is unused.
+            Dim filePath As String = filePaths(lstFiles.SelectedIndex + 1)
             Try
-                Process.Start(hi)
+                Process.Start(filePath)
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Could not open file", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
@@ -164,8 +164,8 @@ Public Class Form1
         If theItem <> ListBox.NoMatches AndAlso theItem < lstFiles.Items.Count Then
             ' Shows the folder of the hovered item. It is set only on change so the tooltip is not
             ' reset on every mouse move.
-            If Not ToolTip1.GetToolTip(lstFiles) = folderNames2(theItem + 1) Then
-                ToolTip1.SetToolTip(lstFiles, folderNames2(theItem + 1))
+            If Not ToolTip1.GetToolTip(lstFiles) = fileFolders(theItem + 1) Then
+                ToolTip1.SetToolTip(lstFiles, fileFolders(theItem + 1))
             End If
         End If
     End Sub
@@ -188,7 +188,7 @@ Public Class Form1
             StartProcessing()
         Catch ex As Exception
             ' The file could not be read, for example because another program holds it.
-            HandleImageLoadError(folderNames(lstFiles.SelectedIndex + 1), ex)
+            HandleFileLoadError(filePaths(lstFiles.SelectedIndex + 1), ex)
             Me.Cursor = Cursors.Default
         End Try
         isBusy = False
@@ -199,13 +199,13 @@ Public Class Form1
         Dim selectedIndex As Integer = lstFiles.SelectedIndex + 1
 
         ' Validate selected index
-        If selectedIndex < 0 OrElse selectedIndex >= folderNames.Length Then
+        If selectedIndex < 0 OrElse selectedIndex >= filePaths.Length Then
             MessageBox.Show("Invalid selection.")
             Return
         End If
 
         ' Get full file path from selected item
-        Dim filePath As String = folderNames(selectedIndex)
+        Dim filePath As String = filePaths(selectedIndex)
 
         ' Validate file existence
         If Not My.Computer.FileSystem.FileExists(filePath) Then
@@ -233,7 +233,7 @@ Public Class Form1
                 viewWRI(filePath, 0, 0)
             Catch ex As Exception
                 LockWindowUpdate(0) ' viewWRI stopped before it released the window.
-                HandleImageLoadError(filePath, ex)
+                HandleFileLoadError(filePath, ex)
             End Try
         End If
 
@@ -242,7 +242,7 @@ Public Class Form1
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub HandleImageLoadError(filePath As String, ex As Exception)
+    Private Sub HandleFileLoadError(filePath As String, ex As Exception)
         ' Log and show error message
         ToolStripStatusLabel1.Text = "Error loading: " & filePath
         LogError(filePath, ex)
@@ -262,25 +262,25 @@ Public Class Form1
     End Sub
 
     ' Adding files to the list
-    Private Sub addFiles(ByVal TfileNames As String())
+    Private Sub addFiles(ByVal fileNames As String())
         Try
             Dim i As Integer = lstFiles.Items.Count
-            For Each inFile In TfileNames
+            For Each inFile In fileNames
                 ' Duplicates are matched by full path, so the same name in another folder is still
                 ' added.
-                If Not folderNames.Contains(inFile) Then
+                If Not filePaths.Contains(inFile) Then
                     ' Lets Escape and form closing be handled between files, which sets
                     ' isCancelled.
                     Application.DoEvents()
-                    Dim FI1 As New IO.FileInfo(inFile)
-                    ' folderNames and folderNames2 are 1-based. List item k sits at slot k+1 and
+                    Dim fileInfo As New IO.FileInfo(inFile)
+                    ' filePaths and fileFolders are 1-based. List item k sits at slot k+1 and
                     ' slot 0 is unused, so both arrays stay one longer than lstFiles.Items. For
                     ' example, the first file added to an empty list resizes both arrays to length
                     ' 2.
-                    ReDim Preserve folderNames(i + 1), folderNames2(i + 1)
-                    folderNames(i + 1) = inFile ' For accessing the file path
-                    folderNames2(i + 1) = FI1.DirectoryName ' For perusing folders
-                    lstFiles.Items.Add(FI1.Name)
+                    ReDim Preserve filePaths(i + 1), fileFolders(i + 1)
+                    filePaths(i + 1) = inFile ' For accessing the file path
+                    fileFolders(i + 1) = fileInfo.DirectoryName ' For perusing folders
+                    lstFiles.Items.Add(fileInfo.Name)
                     i += 1
                     If isCancelled Then Exit For
                 End If

@@ -42,8 +42,8 @@ Public Class WindowTests
                        Dim file As String = Path.Combine(Fixtures, "onerun.wri")
                        AddFile(form, file)
                        Assert.Equal({"onerun.wri"}, form.lstFiles.Items.Cast(Of String)())
-                       Assert.Equal({Nothing, file}, Member(form, "folderNames"))
-                       Assert.Equal({Nothing, Fixtures}, Member(form, "folderNames2"))
+                       Assert.Equal({Nothing, file}, Member(form, "filePaths"))
+                       Assert.Equal({Nothing, Fixtures}, Member(form, "fileFolders"))
                    End Sub)
     End Sub
 
@@ -56,7 +56,7 @@ Public Class WindowTests
                        AddFile(form, Path.Combine(Fixtures, "onerun.wri"))
                        AddFile(form, Path.Combine(other, "onerun.wri"))
                        Assert.Equal({"onerun.wri", "onerun.wri"}, form.lstFiles.Items.Cast(Of String)())
-                       Assert.Equal({Nothing, Fixtures, other}, Member(form, "folderNames2"))
+                       Assert.Equal({Nothing, Fixtures, other}, Member(form, "fileFolders"))
                    End Sub)
     End Sub
 
@@ -124,7 +124,7 @@ Public Class WindowTests
                        form.btnClearfiles.PerformClick()
                        Assert.Equal({"Do you want to clear the list?"}, asked)
                        Assert.Equal(0, form.lstFiles.Items.Count)
-                       Assert.Empty(DirectCast(Member(form, "folderNames"), String()))
+                       Assert.Empty(DirectCast(Member(form, "filePaths"), String()))
                        Assert.Equal("", form.ToolStripStatusLabel1.Text)
                        Assert.Equal("", form.RichTextBox1.Text)
                        Assert.Equal("Add files!", form.Label3.Text)
