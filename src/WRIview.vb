@@ -26,13 +26,12 @@ Module WRIview
         Friend Family As Byte
     End Structure
 
-#Region "Category one Main procedure"
+#Region "Main procedure"
     Public Sub viewWRI(File1 As String, sTab As Integer, rTab As Integer)
         '------------------------------------------------------------------------------
         Dim TextRTB As String
-        Dim TempHeader As String = Space(66)
         Dim Buffer() As Byte
-        Dim L1, L2, L3, L4, L5, L6, L7, o As Integer
+        Dim FootnoteTable, SectionProperty, SectionTable, PageTable, FontTable, DocumentSize, CharTable, ParaTable As Integer
         Dim ObPosition() As Integer = Nothing
         Dim ImgFile() As String = Nothing
         Dim Fonts() As FFNTB
@@ -58,13 +57,13 @@ Module WRIview
         Dim LineCount() As Integer = Nothing
         Dim TabEntry() As Integer = Nothing
         Dim CellPos, LinesCount As Integer
-        Dim Bold, TempI5, Italic, TempB5, Underline, TempB6 As Short
+        Dim Bold, Italic, Underline As Short
         Dim SuperOffset As Integer
         Dim Alignment, RightIndent, LeftIndent, FirstIndent, LineSpacing, HiByte, TempI As Short
         Dim FontIndex, FontSize As Short
         Dim B1 As Byte
-        Dim FontTag() As String = New String(8) {}
-        Dim FontPos() As Integer = New Integer(8) {}
+        Dim TableTag() As String = New String(8) {}
+        Dim TablePos() As Integer = New Integer(8) {}
         Dim LineCounter As Integer
         Dim ParStart() As Integer = Nothing
         Dim ParLength() As Integer = Nothing
@@ -84,7 +83,6 @@ Module WRIview
         Dim FontExists As Boolean
         Dim LeftMargin, TextWidth, RightMargin, PageWidth As Integer
         Dim LastCharPos, TabRefer, TextOffset As Integer
-        Dim ImageExportTask As Integer
         Dim F1 As Integer
         Dim TempL As Integer
         Dim Clip1 As IDataObject
@@ -125,38 +123,37 @@ Module WRIview
         End If
 
         GetWRI.fcMac = GetWRI.fcMac - 128
-        o = GetWRI.pnPara * 128
+        ParaTable = GetWRI.pnPara * 128
         j = fsWri.ReadInt16()
-        L1 = j * 128 'footnote table (not typical for Write)
+        FootnoteTable = j * 128 'footnote table (not typical for Write)
         j = fsWri.ReadInt16()
-        L2 = j * 128 'section property
+        SectionProperty = j * 128 'section property
         j = fsWri.ReadInt16()
-        L3 = j * 128 'section table
+        SectionTable = j * 128 'section table
         j = fsWri.ReadInt16()
-        L4 = j * 128 'page table
+        PageTable = j * 128 'page table
         j = fsWri.ReadInt16()
-        L5 = j * 128 'font table
+        FontTable = j * 128 'font table
         Buffer = fsWri.ReadBytes(66)
-        TempHeader = WriEncoding.GetString(Buffer)
         j = fsWri.ReadInt16()
-        L6 = j * 128 'document size in pages
-        If o = L1 Then o = -1
-        If L1 = L2 Then L1 = -1
-        If L2 = L3 Then L2 = -1
-        If L3 = L4 Then L3 = -1
-        If L4 = L5 Then L4 = -1
-        If L5 = L6 Then L5 = -1
+        DocumentSize = j * 128 'document size in pages
+        If ParaTable = FootnoteTable Then ParaTable = -1
+        If FootnoteTable = SectionProperty Then FootnoteTable = -1
+        If SectionProperty = SectionTable Then SectionProperty = -1
+        If SectionTable = PageTable Then SectionTable = -1
+        If PageTable = FontTable Then PageTable = -1
+        If FontTable = DocumentSize Then FontTable = -1
         'Determine start of the character table
-        L7 = CInt((GetWRI.fcMac + 128 + 127) / 128)
-        L7 = L7 * 128      'convert to start of a 128 byte record
-        fsWri.BaseStream.Position = L7 + 1 - 1
+        CharTable = CInt((GetWRI.fcMac + 128 + 127) / 128)
+        CharTable = CharTable * 128      'convert to start of a 128 byte record
+        fsWri.BaseStream.Position = CharTable + 1 - 1
         TempB = fsWri.ReadByte() 'read the first byte of the record
-        If L7 = o Or TempB <> &H80 Then
-            L7 = L7 - 128                       'remove empty last record
+        If CharTable = ParaTable Or TempB <> &H80 Then
+            CharTable = CharTable - 128                       'remove empty last record
         End If
         'File Header ready
         'Font Table
-        fsWri.BaseStream.Position = L5 + 1 - 1
+        fsWri.BaseStream.Position = FontTable + 1 - 1
         FontsNum = fsWri.ReadInt16() 'number of font names in the font table
         ReDim Fonts(FontsNum), FontString(FontsNum), FontString2(FontsNum)
         For j = 1 To FontsNum
@@ -189,7 +186,7 @@ Module WRIview
                 If Not FontExists Then FontString2(j) = FontString2(j) & "-"
             Else
                 'Missing fonts are -1; no other information
-                fsWri.BaseStream.Position = L5 + 128 - 1
+                fsWri.BaseStream.Position = FontTable + 128 - 1
                 TempB = fsWri.ReadByte()
             End If
         Next
@@ -198,40 +195,40 @@ Module WRIview
         DefaultFont = FontString(1)
 
         'sort the table positions
-        FontTag(1) = "pnpara"
-        FontTag(2) = "pnfntb"
-        FontTag(3) = "pnsep"
-        FontTag(4) = "pnsetb"
-        FontTag(5) = "pnpgtb"
-        FontTag(6) = "pnffntb"
-        FontTag(7) = "pnmac"
-        FontTag(8) = "pnchar"
-        FontPos(1) = o
-        FontPos(2) = L1
-        FontPos(3) = L2
-        FontPos(4) = L3
-        FontPos(5) = L4
-        FontPos(6) = L5
-        FontPos(7) = L6
-        FontPos(8) = L7
+        TableTag(1) = "pnpara"
+        TableTag(2) = "pnfntb"
+        TableTag(3) = "pnsep"
+        TableTag(4) = "pnsetb"
+        TableTag(5) = "pnpgtb"
+        TableTag(6) = "pnffntb"
+        TableTag(7) = "pnmac"
+        TableTag(8) = "pnchar"
+        TablePos(1) = ParaTable
+        TablePos(2) = FootnoteTable
+        TablePos(3) = SectionProperty
+        TablePos(4) = SectionTable
+        TablePos(5) = PageTable
+        TablePos(6) = FontTable
+        TablePos(7) = DocumentSize
+        TablePos(8) = CharTable
         For i = 1 To 8
             For j = 1 To 8
-                If FontPos(i) < FontPos(j) Then
-                    TempC = FontPos(i)
-                    FontPos(i) = FontPos(j)
-                    FontPos(j) = TempC
-                    Temp = FontTag(i)
-                    FontTag(i) = FontTag(j)
-                    FontTag(j) = Temp
+                If TablePos(i) < TablePos(j) Then
+                    TempC = TablePos(i)
+                    TablePos(i) = TablePos(j)
+                    TablePos(j) = TempC
+                    Temp = TableTag(i)
+                    TableTag(i) = TableTag(j)
+                    TableTag(j) = Temp
                 End If
             Next
         Next
         ' SEEK /GET document properties
         ' ============================================
-        If L2 > -1 Then
+        If SectionProperty > -1 Then
             ' SECTION PROPERTY PART
             ' ============================================
-            i = L2 + 1
+            i = SectionProperty + 1
             fsWri.BaseStream.Position = i - 1
             B1 = fsWri.ReadByte()
             Buffer = fsWri.ReadBytes(B1)
@@ -249,10 +246,10 @@ Module WRIview
             Next
             RightMargin = PageWidth - (LeftMargin + TextWidth)
         End If
-        If o > -1 Then
+        If ParaTable > -1 Then
             ' TEXT PROPERTY PART 
             ' ============================================ 
-            i = o + 1
+            i = ParaTable + 1
             Do
                 fsWri.BaseStream.Position = i + 127 - 1
                 TempB = fsWri.ReadByte()
@@ -277,7 +274,6 @@ Module WRIview
                                 ReDim Preserve ImgFile(ImageCounter)
                                 ImgFile(ImageCounter) = "bmp"
                                 IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                                ImageExportTask = 1
                                 Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".wmf", IO.FileMode.Create))
                                 Buffer = WriEncoding.GetBytes(ReadString)
                                 FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
@@ -307,7 +303,6 @@ Module WRIview
                             ReDim Preserve ImgFile(ImageCounter)
                             ImgFile(ImageCounter) = "bmp"
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                            ImageExportTask = 1
                             Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".bmp", IO.FileMode.Create))
                             Buffer = WriEncoding.GetBytes(ReadString)
                             FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
@@ -332,7 +327,6 @@ Module WRIview
                             ReDim Preserve ImgFile(ImageCounter)
                             ImgFile(ImageCounter) = "bmp"
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                            ImageExportTask = 1
                             Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".bmp", IO.FileMode.Create))
                             Buffer = WriEncoding.GetBytes(ReadString)
                             FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
@@ -350,7 +344,6 @@ Module WRIview
                             ReDim Preserve ImgFile(ImageCounter)
                             ImgFile(ImageCounter) = "bmp"
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                            ImageExportTask = 1
                             Dim FileStart2 As New IO.BinaryWriter(IO.File.Open(Application.StartupPath & "\write\" & FileStart.Name & "." & LTrim(Str(ImageCounter)) & ".wmf", IO.FileMode.Create))
                             Buffer = WriEncoding.GetBytes(ReadString)
                             FileStart2.BaseStream.Write(Buffer, 0, Len(ReadString))
@@ -672,20 +665,17 @@ Module WRIview
             Next
         End If
 
-        If L7 = o Then L7 = -1
-        If L7 > -1 Then
+        If CharTable = ParaTable Then CharTable = -1
+        If CharTable > -1 Then
             For j = 1 To 8
-                If FontTag(j) = "pnchar" Then
-                    ObPosLast = FontPos(j + 1)
+                If TableTag(j) = "pnchar" Then
+                    ObPosLast = TablePos(j + 1)
                     Exit For
                 End If
             Next
             ' READ  C H AR     P R O P E R T Y
             ' ----------------------------------
-            i = L7 + 1
-            TempI5 = 0
-            TempB5 = 0
-            TempB6 = 0
+            i = CharTable + 1
             Do
                 fsWri.BaseStream.Position = i + 127 - 1
                 TempB = fsWri.ReadByte()
@@ -940,9 +930,8 @@ Module WRIview
 
         Dim nethead As String
         Dim Temp2, EndString, TheWord As String
-        Dim TempHeader As String = Space(66)
         Dim Buffer() As Byte
-        Dim L1, L2, L3, L4, L5, L6, L7, o As Integer
+        Dim FootnoteTable, SectionProperty, SectionTable, PageTable, FontTable, DocumentSize, CharTable, ParaTable As Integer
         Dim Fonts() As FFNTB
         Dim FontString() As String
         Dim FontString2() As String
@@ -962,11 +951,11 @@ Module WRIview
         Dim LinesCount As Integer
         Dim B1 As Byte
         Dim SectionCount, SectionValue As Short
-        Dim Bold, TempI5, Italic, TempB5, Underline, TempB6 As Short
+        Dim Bold, Italic, Underline As Short
         Dim Superscript, Alignment As Short
         Dim FontIndex, FontSize, TempI As Short
-        Dim FontTag() As String = New String(8) {}
-        Dim FontPos() As Integer = New Integer(8) {}
+        Dim TableTag() As String = New String(8) {}
+        Dim TablePos() As Integer = New Integer(8) {}
         Dim Par() As Integer = Nothing
         Dim indent() As Integer = Nothing
         Dim findent() As Integer = Nothing
@@ -980,7 +969,6 @@ Module WRIview
         Dim LeftIndent, RightIndent, PageBeside As Integer
         Dim FontExists As Boolean
         Dim F1, ObjType, StrLen, StrIdx, CheckByte, BorderType As Integer
-        Dim ImageExportTask As Integer
         Dim StyleVal As Integer
         Dim fsWri As IO.BinaryReader = New IO.BinaryReader(IO.File.Open(File1, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read))
         Dim fsWri2 As IO.BinaryReader = New IO.BinaryReader(IO.File.Open(File1, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read))
@@ -1007,72 +995,71 @@ Module WRIview
         End If
 
         GetWRI.fcMac = GetWRI.fcMac - 128
-        o = GetWRI.pnPara * 128
+        ParaTable = GetWRI.pnPara * 128
         j = fsWri.ReadInt16()
-        L1 = j * 128                          'footnote table (not typical for Write)
+        FootnoteTable = j * 128                          'footnote table (not typical for Write)
         j = fsWri.ReadInt16()
-        L2 = j * 128                          'section property
+        SectionProperty = j * 128                          'section property
         j = fsWri.ReadInt16()
-        L3 = j * 128                          'section table
+        SectionTable = j * 128                          'section table
         j = fsWri.ReadInt16()
-        L4 = j * 128                          'page table
+        PageTable = j * 128                          'page table
         j = fsWri.ReadInt16()
-        L5 = j * 128                          'font table
+        FontTable = j * 128                          'font table
         Buffer = fsWri.ReadBytes(66)
-        TempHeader = WriEncoding.GetString(Buffer)
         j = fsWri.ReadInt16()
-        L6 = j * 128                          'document size in pages
-        If o = L1 Then o = -1
-        If L1 = L2 Then L1 = -1
-        If L2 = L3 Then L2 = -1
-        If L3 = L4 Then L3 = -1
-        If L4 = L5 Then L4 = -1
-        If L5 = L6 Then L5 = -1
+        DocumentSize = j * 128                          'document size in pages
+        If ParaTable = FootnoteTable Then ParaTable = -1
+        If FootnoteTable = SectionProperty Then FootnoteTable = -1
+        If SectionProperty = SectionTable Then SectionProperty = -1
+        If SectionTable = PageTable Then SectionTable = -1
+        If PageTable = FontTable Then PageTable = -1
+        If FontTable = DocumentSize Then FontTable = -1
         'Determine start of the character table
-        L7 = CInt((GetWRI.fcMac + 128 + 127) / 128)
-        L7 = L7 * 128                         'convert to start of a 128 byte record
-        fsWri.BaseStream.Position = L7 + 1 - 1
+        CharTable = CInt((GetWRI.fcMac + 128 + 127) / 128)
+        CharTable = CharTable * 128                         'convert to start of a 128 byte record
+        fsWri.BaseStream.Position = CharTable + 1 - 1
         TempB = fsWri.ReadByte()                'read the first byte of the record
-        If L7 = o Or TempB <> &H80 Then
-            L7 = L7 - 128                       'remove empty last record
+        If CharTable = ParaTable Or TempB <> &H80 Then
+            CharTable = CharTable - 128                       'remove empty last record
         End If
         'File Header ready
         'Font Table
-        fsWri.BaseStream.Position = L5 + 1 - 1
+        fsWri.BaseStream.Position = FontTable + 1 - 1
         FontsNum = fsWri.ReadInt16()            'number of font names in the font table
 
         nethead = nethead + "Identifier           : " + Hex(GetWRI.wIdent) + vbCrLf
         nethead = nethead + "Document Type        : " + GetWRI.dty.ToString() + " (0 = Document)" + vbCrLf
         nethead = nethead + "WTool                : " + Hex(GetWRI.wTool) + vbCrLf
         nethead = nethead + "Text Length          : " + GetWRI.fcMac.ToString() + " bytes" + vbCrLf
-        nethead = nethead + "Paragraph Table      : " + o.ToString() + " - &H" + Hex(o) + vbCrLf
-        If L1 > -1 Then
-            nethead = nethead + "Footnote             : " + L1.ToString() + " - &H" + Hex(L1) + vbCrLf
+        nethead = nethead + "Paragraph Table      : " + ParaTable.ToString() + " - &H" + Hex(ParaTable) + vbCrLf
+        If FootnoteTable > -1 Then
+            nethead = nethead + "Footnote             : " + FootnoteTable.ToString() + " - &H" + Hex(FootnoteTable) + vbCrLf
         Else
-            nethead = nethead + "Footnote Table       : " + L1.ToString() + vbCrLf
+            nethead = nethead + "Footnote Table       : " + FootnoteTable.ToString() + vbCrLf
         End If
-        If L2 > -1 Then
-            nethead = nethead + "Section Property     : " + L2.ToString() + " - &H" + Hex(L2) + vbCrLf
+        If SectionProperty > -1 Then
+            nethead = nethead + "Section Property     : " + SectionProperty.ToString() + " - &H" + Hex(SectionProperty) + vbCrLf
         Else
-            nethead = nethead + "Section Property     : " + L2.ToString() + vbCrLf
+            nethead = nethead + "Section Property     : " + SectionProperty.ToString() + vbCrLf
         End If
-        If L3 > -1 Then
-            nethead = nethead + "Section Table        : " + L3.ToString() + " - &H" + Hex(L3) + vbCrLf
+        If SectionTable > -1 Then
+            nethead = nethead + "Section Table        : " + SectionTable.ToString() + " - &H" + Hex(SectionTable) + vbCrLf
         Else
-            nethead = nethead + "Section Table        : " + L3.ToString() + vbCrLf
+            nethead = nethead + "Section Table        : " + SectionTable.ToString() + vbCrLf
         End If
-        If L4 > -1 Then
-            nethead = nethead + "Page Table           : " + L4.ToString() + " - &H" + Hex(L4) + vbCrLf
+        If PageTable > -1 Then
+            nethead = nethead + "Page Table           : " + PageTable.ToString() + " - &H" + Hex(PageTable) + vbCrLf
         Else
-            nethead = nethead + "Page Table           : " + L4.ToString() + vbCrLf
+            nethead = nethead + "Page Table           : " + PageTable.ToString() + vbCrLf
         End If
-        If L5 > -1 Then
-            nethead = nethead + "Font Face Name Table : " + L5.ToString() + " - &H" + Hex(L5) + vbCrLf
+        If FontTable > -1 Then
+            nethead = nethead + "Font Face Name Table : " + FontTable.ToString() + " - &H" + Hex(FontTable) + vbCrLf
         Else
-            nethead = nethead + "Font Face Name Table : " + L5.ToString() + vbCrLf
+            nethead = nethead + "Font Face Name Table : " + FontTable.ToString() + vbCrLf
         End If
-        nethead = nethead + "Pages                : " + (L6 \ 128).ToString() + vbCrLf
-        nethead = nethead + "Character Table      : " + L7.ToString() + " - &H" + Hex(L7) + vbCrLf
+        nethead = nethead + "Pages                : " + (DocumentSize \ 128).ToString() + vbCrLf
+        nethead = nethead + "Character Table      : " + CharTable.ToString() + " - &H" + Hex(CharTable) + vbCrLf
         nethead = nethead + "Fonts                : " + FontsNum.ToString() + vbCrLf
         ReDim Fonts(FontsNum), FontString(FontsNum), FontString2(FontsNum)
         For j = 1 To FontsNum
@@ -1105,49 +1092,49 @@ Module WRIview
                 If Not FontExists Then FontString2(j) = FontString2(j) & "-"
             Else
                 'Missing fonts are -1; no other information
-                fsWri.BaseStream.Position = L5 + 128 - 1
+                fsWri.BaseStream.Position = FontTable + 128 - 1
                 TempB = fsWri.ReadByte()
             End If
         Next
         DefaultFont = FontString(1)
 
         'sort the table positions
-        FontTag(1) = "pnpara"
-        FontTag(2) = "pnfntb"
-        FontTag(3) = "pnsep"
-        FontTag(4) = "pnsetb"
-        FontTag(5) = "pnpgtb"
-        FontTag(6) = "pnffntb"
-        FontTag(7) = "pnmac"
-        FontTag(8) = "pnchar"
-        FontPos(1) = o
-        FontPos(2) = L1
-        FontPos(3) = L2
-        FontPos(4) = L3
-        FontPos(5) = L4
-        FontPos(6) = L5
-        FontPos(7) = L6
-        FontPos(8) = L7
+        TableTag(1) = "pnpara"
+        TableTag(2) = "pnfntb"
+        TableTag(3) = "pnsep"
+        TableTag(4) = "pnsetb"
+        TableTag(5) = "pnpgtb"
+        TableTag(6) = "pnffntb"
+        TableTag(7) = "pnmac"
+        TableTag(8) = "pnchar"
+        TablePos(1) = ParaTable
+        TablePos(2) = FootnoteTable
+        TablePos(3) = SectionProperty
+        TablePos(4) = SectionTable
+        TablePos(5) = PageTable
+        TablePos(6) = FontTable
+        TablePos(7) = DocumentSize
+        TablePos(8) = CharTable
         For i = 1 To 8
             For j = 1 To 8
-                If FontPos(i) < FontPos(j) Then
-                    TempC = FontPos(i)
-                    FontPos(i) = FontPos(j)
-                    FontPos(j) = TempC
-                    Temp = FontTag(i)
-                    FontTag(i) = FontTag(j)
-                    FontTag(j) = Temp
+                If TablePos(i) < TablePos(j) Then
+                    TempC = TablePos(i)
+                    TablePos(i) = TablePos(j)
+                    TablePos(j) = TempC
+                    Temp = TableTag(i)
+                    TableTag(i) = TableTag(j)
+                    TableTag(j) = Temp
                 End If
             Next
         Next
         ' SEEK /GET document properties
         ' ============================================
-        If L4 > -1 Then
+        If PageTable > -1 Then
             ' PAGE TABLE PART
             ' ============================================
             nethead = nethead & vbCrLf & vbCrLf & "Page Table" & vbCrLf
             nethead = nethead & "----------"
-            i = L4 + 1
+            i = PageTable + 1
             fsWri.BaseStream.Position = i - 1
             j = fsWri.ReadInt16()
             nethead = nethead & vbCrLf & "Descriptors : " + j.ToString()
@@ -1163,13 +1150,13 @@ Module WRIview
             Next
         End If
 
-        If L2 > -1 Then
+        If SectionProperty > -1 Then
             ' SECTION PROPERTY PART
             ' ============================================
             nethead = nethead & vbCrLf & vbCrLf & "Section Property" & vbCrLf
             nethead = nethead & "----------------"
 
-            i = L2 + 1
+            i = SectionProperty + 1
             fsWri.BaseStream.Position = i - 1
             B1 = fsWri.ReadByte()
             nethead = nethead & vbCrLf & "Bytes              : " + B1.ToString() + vbCrLf
@@ -1253,10 +1240,10 @@ Module WRIview
 
         ' SECTION TABLE PART
         ' ============================================
-        If L3 > -1 Then
+        If SectionTable > -1 Then
             nethead = nethead & vbCrLf & vbCrLf & "Section Table" & vbCrLf
             nethead = nethead & "-------------"
-            i = L3 + 1
+            i = SectionTable + 1
             fsWri.BaseStream.Position = i - 1
             SectionCount = fsWri.ReadInt16()
             nethead = nethead + vbCrLf + "Tables      : " & SectionCount.ToString()
@@ -1273,12 +1260,12 @@ Module WRIview
             Next
         End If
 
-        If o > -1 Then
+        If ParaTable > -1 Then
             ' TEXT PROPERTY PART 
             ' ============================================ 
             nethead = nethead & vbCrLf & vbCrLf & "Paragraph Table" & vbCrLf
             nethead = nethead & "---------------"
-            i = o + 1
+            i = ParaTable + 1
             Do
                 fsWri.BaseStream.Position = i + 127 - 1
                 TempB = fsWri.ReadByte()
@@ -1391,7 +1378,6 @@ Module WRIview
                             Mid(ReadString, 1, 1) = Chr(1)
                             ImageCount += 1
                             IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                            ImageExportTask = 1
                         End If
                         F1 = 1
                     End If
@@ -1402,7 +1388,6 @@ Module WRIview
                         ReadString = Mid(Temp, B3, Len(Temp) - B3 + 1)
                         ImageCount += 1
                         IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                        ImageExportTask = 1
                         F1 = 1
                     End If
                     B3 = InStr(1, LCase(Temp), Chr(0) & "bitmap" & Chr(0))
@@ -1411,7 +1396,6 @@ Module WRIview
                         ReadString = Mid(Temp, B3 + 20, Len(Temp) - (B3 + 20) + 1)
                         ImageCount += 1
                         IO.Directory.CreateDirectory(Application.StartupPath & "\write")
-                        ImageExportTask = 1
                         F1 = 1
                     End If
 
@@ -1636,11 +1620,11 @@ Module WRIview
                 i = i + 128
             Loop
         End If
-        If L7 = o Then L7 = -1
-        If L7 > -1 Then
+        If CharTable = ParaTable Then CharTable = -1
+        If CharTable > -1 Then
             For j = 1 To 8
-                If FontTag(j) = "pnchar" Then
-                    ObPosLast = FontPos(j + 1)
+                If TableTag(j) = "pnchar" Then
+                    ObPosLast = TablePos(j + 1)
                     Exit For
                 End If
             Next
@@ -1649,10 +1633,7 @@ Module WRIview
 
             nethead = nethead & vbCrLf & vbCrLf & "Character Table" & vbCrLf
             nethead = nethead & "---------------"
-            i = L7 + 1
-            TempI5 = 0
-            TempB5 = 0
-            TempB6 = 0
+            i = CharTable + 1
             Do
                 fsWri.BaseStream.Position = i + 127 - 1
                 TempB = fsWri.ReadByte()
